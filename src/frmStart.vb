@@ -9,7 +9,7 @@ Imports System.Runtime.InteropServices
 ''' Always-on-top call bar. Timer1 polls the shared command table every 500 ms, and the call
 ''' handlers log each call to the anrufe and anrufeserver tables.
 ''' </summary>
-Public Class frmStart
+Partial Public Class frmStart
 
     '****************************************************************************************************
     'Geerbte Sachen
