@@ -59,9 +59,9 @@ Public Class OleDbConnection
         For Each sScript As String In {"schema.sql", "cmdTools.sql"}
             Dim sText As String = File.ReadAllText(Path.Combine(ApplicationPath(), sScript))
             For Each sStmt As String In Split(Text.RegularExpressions.Regex.Replace(sText, "--.*", ""), ";")
-                sStmt = Trim(sStmt)
-                If sStmt Like "USE *" Then sDB = Mid(sStmt, 5)
-                If sStmt Like "CREATE TABLE*" And sDB = Path.GetFileNameWithoutExtension(sFile) Then
+                sStmt = sStmt.Trim()
+                If sStmt.StartsWith("USE ", StringComparison.OrdinalIgnoreCase) Then sDB = Mid(sStmt, 5)
+                If sStmt.StartsWith("CREATE TABLE", StringComparison.OrdinalIgnoreCase) And sDB = Path.GetFileNameWithoutExtension(sFile) Then
                     Using cmd As New SqliteCommand(Replace(sStmt, "AUTO_INCREMENT", ""), Sqlite)
                         cmd.ExecuteNonQuery()
                     End Using
