@@ -22,10 +22,11 @@ Public Class IniFile
             Dim sGrp As String = ""
             For Each sLine As String In IO.File.ReadAllLines(sFile, Text.Encoding.Default)
                 sLine = Trim(sLine)
+                Dim iIs As Integer = InStr(sLine, "=")
                 If sLine Like "[[]*]" Then
                     sGrp = Mid(sLine, 2, Len(sLine) - 2)
-                ElseIf InStr(sLine, "=") > 1 And Not sLine Like ";*" Then
-                    Werte(sGrp & "|" & Trim(Left(sLine, InStr(sLine, "=") - 1))) = Trim(Mid(sLine, InStr(sLine, "=") + 1))
+                ElseIf iIs > 1 And Not sLine Like ";*" Then
+                    Werte(sGrp & "|" & Trim(Left(sLine, iIs - 1))) = Trim(Mid(sLine, iIs + 1))
                 End If
             Next
             SQLServerAktiviert = c_bool(Wert("SQLServer", "Aktiviert"))

@@ -16,13 +16,13 @@ Public Class Tab_Tapi_telidx_Ext
     Public Function FindAdresse(ByVal sTelNr As String, ByRef bUngenau As Boolean) As Boolean
         bUngenau = False
         Try
-            ReadByFilter("Tel = '" & Replace(sTelNr, "'", "''") & "'", "")
             Dim sNr As String = sTelNr
-            Do While NoMatch And Not cEinst.Tapi_Genau And Len(sNr) > 6
-                sNr = Left(sNr, Len(sNr) - 1)
+            Do
                 ReadByFilter("Tel = '" & Replace(sNr, "'", "''") & "'", "")
-                bUngenau = Not NoMatch
+                If Not NoMatch Or cEinst.Tapi_Genau Or Len(sNr) <= 6 Then Exit Do
+                sNr = Left(sNr, Len(sNr) - 1)
             Loop
+            bUngenau = Not NoMatch And sNr <> sTelNr
         Catch ex As Exception
             msgError(ex)
         End Try
