@@ -58,6 +58,7 @@ Partial Public Class frmStart
             TopMost = True
 
             If cEinst.DebugModus Then
+                btnTest.Visible = True
             End If
         Catch ex As Exception
             msgError(ex)

@@ -55,6 +55,24 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Sub TestButtonOnlyInDebugModeLooksUpAndOpensAddress()
+        Dim f As frmStart = StartBar(NewBase())
+        Assert.False(f.btnTest.Visible)
+        CloseBar(f)
+        Dim sBase As String = NewBase()
+        f = StartBar(sBase, "|0|Debug")
+        Try
+            Assert.True(f.btnTest.Visible)
+            f.btnTest.PerformClick()
+            Assert.Matches("^01701234567 Müller, Stuttgart \d\d:\d\d$", f.AnrufText.Text)
+            f.btnOpenAdresse.PerformClick()
+            Assert.Equal("OpenAdr|Kunde|1001|Bad", CommandRow(sBase, "cmd2hw.txt"))
+        Finally
+            CloseBar(f)
+        End Try
+    End Sub
+
+    <Fact>
     Sub TestanrufIsLoggedThroughAccessBranch()
         Dim sBase As String = NewBase(bAccess:=True)
         Dim f As frmStart = StartBar(sBase)
