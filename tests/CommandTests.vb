@@ -56,10 +56,10 @@ Public Class CommandTests
 
     <Fact>
     Sub TestButtonOnlyInDebugModeLooksUpAndOpensAddress()
-        Dim f As frmStart = StartBar(NewBase())
+        Dim sBase As String = NewBase()
+        Dim f As frmStart = StartBar(sBase)
         Assert.False(f.btnTest.Visible)
         CloseBar(f)
-        Dim sBase As String = NewBase()
         f = StartBar(sBase, "|0|Debug")
         Try
             Assert.True(f.btnTest.Visible)
