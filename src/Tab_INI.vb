@@ -272,9 +272,10 @@ Public Class Tab_INI
             If IsNothing(conn) Then Exit Try
             Using conn
                 Dim sSQL As String = "UPDATE " & TableName &
-                     " SET  [Wert] = ?  WHERE [Var] = ?"
+                     " SET  [Wert] = ?  WHERE [Grp] = ? and [Var] = ?"
                 Using cmd As New OleDbCommand(sSQL, conn)
                     cmd.Parameters.Add("@Wert", OleDbType.LongVarChar).Value = Wert
+                    cmd.Parameters.Add("@Grp", OleDbType.VarChar).Value = c_left(Grp, 20)
                     cmd.Parameters.Add("@Var", OleDbType.VarChar).Value = c_left(Var, 50)
                     Try
                         conn.Open()
@@ -301,9 +302,10 @@ Public Class Tab_INI
             If IsNothing(conn) Then Exit Try
             Using conn
                 Dim sSQL As String = "UPDATE " & TableName &
-                     " SET  `Wert`=@Wert  WHERE Var = @Var"
+                     " SET  `Wert`=@Wert  WHERE Grp = @Grp and Var = @Var"
                 Using cmd As New MySqlCommand(sSQL, conn)
                     cmd.Parameters.AddWithValue("@Wert", Wert)
+                    cmd.Parameters.AddWithValue("@Grp", c_left(Grp, 20))
                     cmd.Parameters.AddWithValue("@Var", c_left(Var, 50))
                     Try
                         conn.Open()

@@ -18,6 +18,7 @@ Public Class frmEinstTests
         Try
             SendCommand(sBase, "openeinst")
             Dim e As frmEinst = Einstellungen(f)
+            Assert.True(New Tab_INI With {.Grp = "Andere", .Var = "TAPI_Amt", .Wert = "5"}.Insert())
             Assert.Equal("PN Testleitung", e.cboLine.Text)
             Assert.Equal("200", e.txtPosX.Text)
             e.txtAmt.Text = "8"
@@ -26,6 +27,7 @@ Public Class frmEinstTests
             e.btnSpeichern.PerformClick()
             Assert.True(WaitFor(Function() f.AnrufText.Text = "Bereit" And f.Timer1.Enabled))
             Assert.Equal("8", New Tab_INI("Optionen", "TAPI_Amt").Wert)
+            Assert.Equal("5", New Tab_INI("Andere", "TAPI_Amt").Wert)
             Assert.Equal("120", New Tab_INI("Optionen", "TAPI_PosX").Wert)
             Assert.Equal("True", New Tab_INI("Optionen", "TAPI_Anruf_Fuehrende0Abschneiden").Wert)
             Assert.Equal("8", cEinst.TAPI_Amt)
