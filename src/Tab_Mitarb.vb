@@ -287,15 +287,16 @@ Public Class Tab_Mitarb
             If IsNothing(oConn) Then
             Else
                 Using oConn
-                    ' Only Name1 is written. Changes to Grp, Matchcode or Buero are not saved by
-                    ' Update.
                     Dim cmdStr = "UPDATE " & TableName & " SET " &
-                             " [Name1] = ? " &
+                             " [Grp] = ?, [Matchcode] = ?, [Name1] = ?, [Buero] = ? " &
                                           " WHERE [Nr] = ?"
 
                     Using cmd As New OleDbCommand(cmdStr, oConn)
+                        cmd.Parameters.Add("@Grp", OleDbType.VarChar).Value = c_left(Grp, 50)
+                        cmd.Parameters.Add("@Matchcode", OleDbType.VarChar).Value = c_left(Matchcode, 30)
                         cmd.Parameters.Add("@Name1", OleDbType.VarChar).Value = c_left(Name1, 40)
-                        ' Must come after Name1 to match the order of the two ? placeholders.
+                        cmd.Parameters.Add("@Buero", OleDbType.VarChar).Value = c_left(Buero, 50)
+                        ' Must come last to match the order of the ? placeholders.
                         cmd.Parameters.Add("@Nr", OleDbType.Integer).Value = Nr
                         Try
                             oConn.Open()
@@ -329,11 +330,14 @@ Public Class Tab_Mitarb
             Else
                 Using oConn
                     Dim cmdStr = "UPDATE " & TableName & " SET " &
-                             " `Name1`=@Name1 " &
+                             " `Grp`=@Grp, `Matchcode`=@Matchcode, `Name1`=@Name1, `Buero`=@Buero " &
                                           " WHERE Nr = @Nr"
 
                     Using cmd As New MySqlCommand(cmdStr, oConn)
+                        cmd.Parameters.AddWithValue("@Grp", c_left(Grp, 50))
+                        cmd.Parameters.AddWithValue("@Matchcode", c_left(Matchcode, 30))
                         cmd.Parameters.AddWithValue("@Name1", c_left(Name1, 40))
+                        cmd.Parameters.AddWithValue("@Buero", c_left(Buero, 50))
                         cmd.Parameters.AddWithValue("@Nr", Nr)
                         Try
                             oConn.Open()

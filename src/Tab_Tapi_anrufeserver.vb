@@ -177,7 +177,7 @@ Public Class Tab_Tapi_anrufeserver
 
     ''' <summary>
     ''' ID is not in the column list, so the database assigns it. ID is then replaced by the
-    ''' converted scalar result.
+    ''' new key.
     ''' </summary>
     Function Insert() As Boolean
         Dim conBez As String = "Function Tab_Tapi_anrufeserver.insert "
@@ -216,7 +216,10 @@ Public Class Tab_Tapi_anrufeserver
                         cmd.Parameters.Add("@KzNeu", OleDbType.Boolean).Value = KzNeu
                         Try
                             con.Open()
-                            ID = c_int(cmd.ExecuteScalar())
+                            cmd.ExecuteNonQuery()
+                            ' Jet runs one statement per command; the new key comes from the same
+                            ' connection.
+                            ID = c_int(New OleDbCommand("SELECT @@IDENTITY", con).ExecuteScalar())
                             con.Close()
                             ret = True
                         Catch ex As Exception
@@ -241,7 +244,7 @@ Public Class Tab_Tapi_anrufeserver
             Dim con As MySqlConnection = dbAdressen.getConnMySQL()
             If IsNothing(con) = False Then
                 Using con
-                    Dim sqlCmd As String = "INSERT INTO " & TableName & " (`AnrufNr`, `KzAngenommen`, `NameAngenommen`, `Bemerkungen`, `KzUebernommen`, `KzNeu`) VALUES (@AnrufNr, @KzAngenommen, @NameAngenommen, @Bemerkungen, @KzUebernommen, @KzNeu)"
+                    Dim sqlCmd As String = "INSERT INTO " & TableName & " (`AnrufNr`, `KzAngenommen`, `NameAngenommen`, `Bemerkungen`, `KzUebernommen`, `KzNeu`) VALUES (@AnrufNr, @KzAngenommen, @NameAngenommen, @Bemerkungen, @KzUebernommen, @KzNeu); SELECT LAST_INSERT_ID()"
 
                     Using cmd As MySqlCommand = New MySqlCommand(sqlCmd, con)
                         cmd.Parameters.AddWithValue("@AnrufNr", c_left(AnrufNr, 50))

@@ -100,7 +100,7 @@ Public Class Tab_cmdTools
                     Using cmd = New OleDbCommand(sql, con)
                         Try
                             con.Open()
-                            cmd.ExecuteNonQuery()
+                            NoMatch = (cmd.ExecuteNonQuery() = 0)
                             con.Close()
                         Catch ex As Exception
 

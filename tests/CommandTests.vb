@@ -32,6 +32,8 @@ Public Class CommandTests
             WaitFor(Function() False, 2)
             Assert.True(f.Visible)
             Assert.Equal("close", CommandRow(sBase, "cmd2Tapi.txt"))
+            Assert.True(New Tab_cmdTools(sBase & "Temp/").Delete("CmdName = 'cmd2Tapi.txt'"))
+            Assert.False(New Tab_cmdTools(sBase & "Temp/").Delete("CmdName = 'cmd2Tapi.txt'"))
         Finally
             CloseBar(f)
         End Try
@@ -88,6 +90,15 @@ Public Class CommandTests
             Assert.Equal(Today, a.AnrufDatumZeit.Date)
             Assert.True(New Tab_Tapi_anrufeserver(a.ServerID).KzNeu)
             Assert.Equal("", CommandRow(sBase, "cmd2Tapi.txt"))
+            Dim s As New Tab_Tapi_anrufeserver With {.AnrufNr = "Zweiter"}
+            Assert.True(s.Insert())
+            Assert.Equal("Zweiter", New Tab_Tapi_anrufeserver(s.ID).AnrufNr)
+            Dim m As New Tab_Mitarb With {.Nr = 8, .Matchcode = "KOCH"}
+            Assert.True(m.Insert())
+            m.Matchcode = "KOCH2"
+            m.Buero = "Lager"
+            Assert.True(m.Update())
+            Assert.Equal("KOCH2 Lager", New Tab_Mitarb(8).Matchcode & " " & New Tab_Mitarb(8).Buero)
         Finally
             CloseBar(f)
         End Try

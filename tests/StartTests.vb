@@ -33,6 +33,9 @@ Public Class StartTests
             Assert.Equal("cmd2Tapi_2.txt", cEinst.sCmdName2Tapi)
             Assert.True(cEinst.TAPI_AnrufeAnzeigen)
             Assert.Equal("HUBER", cEinst.MitarbeiterMatchcode)
+            Dim m As New Tab_Mitarb(7) With {.Matchcode = "HUBER2", .Buero = "Lager"}
+            Assert.True(m.Update())
+            Assert.Equal("HUBER2 Lager Anna Huber", New Tab_Mitarb(7).Matchcode & " " & New Tab_Mitarb(7).Buero & " " & New Tab_Mitarb(7).Name1)
             Assert.Equal(New Point(200, 40), f.Location)
             Assert.Equal("Bereit", f.AnrufText.Text)
             Assert.Equal(cEinst.Version, New Tab_INI("Optionen", "TAPI_Version").Wert)

@@ -20,6 +20,9 @@ Public Class TapiTests
             Assert.False(s.KzNeu)
             Assert.Equal("HUBER 7", s.NameAngenommen)
             Assert.False(a.CallActive)
+            Dim s2 As New Tab_Tapi_anrufeserver With {.AnrufNr = "Zweiter"}
+            Assert.True(s2.Insert())
+            Assert.Equal("Zweiter", New Tab_Tapi_anrufeserver(s2.ID).AnrufNr)
         Finally
             CloseBar(f)
         End Try

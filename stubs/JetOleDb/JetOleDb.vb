@@ -94,10 +94,10 @@ Public Class OleDbCommand
     Public ReadOnly Property Parameters As OleDbParameterCollection
 
     ''' <summary>
-    ''' Jet's "Delete * FROM" becomes SQLite's "DELETE FROM".
+    ''' Jet's "Delete * FROM" becomes SQLite's "DELETE FROM", and @@IDENTITY last_insert_rowid().
     ''' </summary>
     Public Sub New(ByVal sSQL As String, ByVal conn As OleDbConnection)
-        oCmd = New SqliteCommand(Replace(sSQL, "Delete * FROM", "DELETE FROM"), conn.Sqlite)
+        oCmd = New SqliteCommand(Replace(Replace(sSQL, "Delete * FROM", "DELETE FROM"), "@@IDENTITY", "last_insert_rowid()"), conn.Sqlite)
         Parameters = New OleDbParameterCollection(oCmd)
     End Sub
 
