@@ -68,6 +68,7 @@ Public Class Einst
             End If
             ' Read_DBWerte reads the database only when this is True.
             Teil1_OK = b
+            bOK = b
 
         Catch ex As Exception
             msgError(ex)

@@ -67,7 +67,7 @@ Module modDB
       If dateValue < c_Date("0001-01-01") Then
         cmd.Parameters.Add("@" & sFldname, MySqlDbType.Date).Value = DBNull.Value
       Else
-        cmd.Parameters.Add("@" & sFldname, MySqlDbType.Date).Value = dateValue.TimeOfDay
+        cmd.Parameters.Add("@" & sFldname, MySqlDbType.Time).Value = dateValue.TimeOfDay
       End If
       cmdPars_AddTime_versuch = True
     Catch ex As Exception
@@ -441,9 +441,9 @@ Module modDB
       Dim oStdWert As New Tab_Stdrdwerte(sFld)
       oStdWert.Wert = sWert
       If oStdWert.NoMatch Then
-        oStdWert.Insert()
+        setStdWert = oStdWert.Insert()
       Else
-        oStdWert.Update()
+        setStdWert = oStdWert.Update()
       End If
     Catch ex As Exception
     End Try

@@ -36,24 +36,31 @@ Module modSonst
                 If fi.Exists Then
                     ' Once the log exceeds 2 MB (2 * 1024 * 1024 = 2,097,152 bytes), it is renamed
                     ' with a date prefix, e.g. yyyy-MM-dd_Error.txt, and a new Error.txt is
-                    ' started. If that name already exists, MoveTo throws and the outer Catch
-                    ' drops this entry.
+                    ' started. If that day's file already exists, the log is appended to it.
                     If fi.Length > ((1024 * 1024) * 2) Then
                         Dim FileName As String = fi.DirectoryName & "\" & Format(Now(), "yyyy-MM-dd") & "_" & fi.Name
-                        fi.MoveTo(FileName)
+                        If File.Exists(FileName) Then
+                            File.AppendAllText(FileName, File.ReadAllText(sFile))
+                            fi.Delete()
+                        Else
+                            fi.MoveTo(FileName)
+                        End If
                     End If
                 End If
                 fs = New FileStream(sFile, FileMode.OpenOrCreate, FileAccess.Write)
                 sw = New StreamWriter(fs)
-                ' OpenOrCreate does not append by itself, so seeking to the end keeps earlier
-                ' entries from being overwritten.
-                sw.BaseStream.Seek(0, SeekOrigin.End)
+                Try
+                    ' OpenOrCreate does not append by itself, so seeking to the end keeps earlier
+                    ' entries from being overwritten.
+                    sw.BaseStream.Seek(0, SeekOrigin.End)
 
-                sw.WriteLine()
-                sw.Write(Now())
-                sw.Write(" " & ErrorMessage & vbNewLine & "---------------------------------------------------------------------------------------------------------------------------------")
-                sw.Close()
-                fs.Close()
+                    sw.WriteLine()
+                    sw.Write(Now())
+                    sw.Write(" " & ErrorMessage & vbNewLine & "---------------------------------------------------------------------------------------------------------------------------------")
+                Finally
+                    sw.Close()
+                    fs.Close()
+                End Try
 
             End If
 
