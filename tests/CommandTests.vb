@@ -98,7 +98,8 @@ Public Class CommandTests
             m.Matchcode = "KOCH2"
             m.Buero = "Lager"
             Assert.True(m.Update())
-            Assert.Equal("KOCH2 Lager", New Tab_Mitarb(8).Matchcode & " " & New Tab_Mitarb(8).Buero)
+            Dim r As New Tab_Mitarb(8)
+            Assert.Equal("KOCH2 Lager", r.Matchcode & " " & r.Buero)
         Finally
             CloseBar(f)
         End Try

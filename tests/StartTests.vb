@@ -35,7 +35,8 @@ Public Class StartTests
             Assert.Equal("HUBER", cEinst.MitarbeiterMatchcode)
             Dim m As New Tab_Mitarb(7) With {.Matchcode = "HUBER2", .Buero = "Lager"}
             Assert.True(m.Update())
-            Assert.Equal("HUBER2 Lager Anna Huber", New Tab_Mitarb(7).Matchcode & " " & New Tab_Mitarb(7).Buero & " " & New Tab_Mitarb(7).Name1)
+            Dim r As New Tab_Mitarb(7)
+            Assert.Equal("HUBER2 Lager Anna Huber", r.Matchcode & " " & r.Buero & " " & r.Name1)
             Assert.Equal(New Point(200, 40), f.Location)
             Assert.Equal("Bereit", f.AnrufText.Text)
             Assert.Equal(cEinst.Version, New Tab_INI("Optionen", "TAPI_Version").Wert)
