@@ -72,9 +72,7 @@ Partial Public Class frmStart
     ''' </summary>
     Public Sub Init()
         Try
-            Dim x = cEinst.TAPI_Line
-
-            If cTapi.OpenLineByName(x) Then
+            If cTapi.OpenLineByName(cEinst.TAPI_Line) Then
                 AnrufText.Text = "Bereit"
             Else
                 AnrufText.Text = "Nicht bereit"
@@ -134,8 +132,8 @@ Partial Public Class frmStart
         Try
             ' Immer an DB "tCmdTools" , ToolName = "TAPI" anhängen, immer löschen wenn ausgelesen
 
-            Dim sCmd2Hw = cmd_FromHW()
-            Dim aPar As String() = Split(CStr(sCmd2Hw), "|")
+            Dim sCmd2Tapi = cmd_FromHW()
+            Dim aPar As String() = Split(CStr(sCmd2Tapi), "|")
 
             ' Under Option Compare Text, Select Case ignores case, so "Dial" also matches
             ' "dial".
@@ -168,8 +166,8 @@ Partial Public Class frmStart
                     ' This is the time since midnight in 100 µs units. At 10:00 it is
                     ' 360,000,000, and the daily maximum of 864,000,000 stays below the Int32
                     ' limit that CInt in OnAnruf needs.
-                    Dim x = c_int(DateTime.Now.Ticks / 1000 - Date.Today.Ticks / 1000)
-                    OnAnruf(x, "", "", aPar(1))
+                    Dim iCallID = c_int(DateTime.Now.Ticks / 1000 - Date.Today.Ticks / 1000)
+                    OnAnruf(iCallID, "", "", aPar(1))
             End Select
 
 
@@ -226,20 +224,20 @@ Partial Public Class frmStart
     ''' </summary>
     Public Function cmd_FromHW() As Object
         ' Immer an DB "tCmdTools" , ToolName = "TAPI" anhängen!
-        Dim sCmd2Hw As String = ""
+        Dim sCmd2Tapi As String = ""
 
         Try
 
             Dim cCmd As New Tab_cmdTools(cEinst.PathTemp)
             cCmd.ReadByFilter("Toolname = 'TAPI' and CmdName = '" & Replace(cEinst.sCmdName2Tapi, "'", "''") & "'", "")
             If Not cCmd.NoMatch Then
-                sCmd2Hw = cCmd.CmdPar
+                sCmd2Tapi = cCmd.CmdPar
             End If
         Catch ex As Exception
             msgError(ex)
         End Try
 
-        Return sCmd2Hw
+        Return sCmd2Tapi
 
     End Function
     ''' <summary>
@@ -458,10 +456,10 @@ Partial Public Class frmStart
 
             cTapi.CloseLineByName(cEinst.TAPI_Line)
 
-            Dim x = New frmEinst(Me)
+            Dim frm = New frmEinst(Me)
 
-            x.Show()
-            x.TopMost = True
+            frm.Show()
+            frm.TopMost = True
 
         Catch ex As Exception
             msgError(ex)
@@ -491,13 +489,13 @@ Partial Public Class frmStart
     ''' </summary>
     Private Sub btnTest_Click(sender As Object, e As EventArgs) Handles btnTest.Click
         Try
-            Dim x As String = ""
-            Dim z As Integer = 0
-            Dim y As String = ""
-            AnrufText.Text = Test_FindAdresse("01701234567", x, z, y)
-            mAdressart = x
-            mAdressNr = z
-            mObjekt = y
+            Dim sAdressart As String = ""
+            Dim iAdressNr As Integer = 0
+            Dim sObjekt As String = ""
+            AnrufText.Text = Test_FindAdresse("01701234567", sAdressart, iAdressNr, sObjekt)
+            mAdressart = sAdressart
+            mAdressNr = iAdressNr
+            mObjekt = sObjekt
         Catch ex As Exception
             msgError(ex)
         End Try
