@@ -26,7 +26,7 @@ Public Class Tab_Stdrdwerte
             Read(Feld)
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
     End Sub
 
@@ -46,7 +46,7 @@ Public Class Tab_Stdrdwerte
             ReadByFilter(sFilter)
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return Not NoMatch
     End Function
@@ -68,7 +68,7 @@ Public Class Tab_Stdrdwerte
             End If
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return Not NoMatch
     End Function
@@ -110,13 +110,13 @@ Public Class Tab_Stdrdwerte
                         Loop
                         conn.Close()
                     Catch ex As Exception
-                        modsonst.msgError(ex)
+                        modSonst.msgError(ex)
                     End Try
                 End Using
             End Using
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return Not NoMatch
     End Function
@@ -138,10 +138,10 @@ Public Class Tab_Stdrdwerte
                     sSql = sSql & " WHERE " & sFilter
                 End If
 
-                Using cmd As New mysql.data.mysqlclient.mysqlcommand(sSql, conn)
+                Using cmd As New MySql.Data.MySqlClient.MySqlCommand(sSql, conn)
                     Try
                         conn.Open()
-                        Dim reader As mysql.data.mysqlclient.mysqldatareader = cmd.ExecuteReader
+                        Dim reader As MySql.Data.MySqlClient.MySqlDataReader = cmd.ExecuteReader
                         Do While reader.Read
                             Feld = col_Str(reader, "feld", 0)
                             Typ = col_Str(reader, "typ", 0)
@@ -152,13 +152,13 @@ Public Class Tab_Stdrdwerte
                         Loop
                         conn.Close()
                     Catch ex As Exception
-                        modsonst.msgError(ex)
+                        modSonst.msgError(ex)
                     End Try
                 End Using
             End Using
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return Not NoMatch
     End Function
@@ -178,7 +178,7 @@ Public Class Tab_Stdrdwerte
 
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return ret
     End Function
@@ -195,14 +195,11 @@ Public Class Tab_Stdrdwerte
                 Using cmd As New OleDb.OleDbCommand(sSql, conn)
                     ' Parameters are added in the same order as the three ? placeholders, because
                     ' OleDb matches them by position, not by name.
-                    Dim pFeld = cmd.Parameters.Add("@feld", OleDb.OleDbType.VarChar)
                     ' The limits 50, 50 and 250 are used in Insert and Update for both databases
                     ' and must stay the same in all four places.
-                    pFeld.Value = c_left(Feld, 50)
-                    Dim pTyp = cmd.Parameters.Add("@typ", OleDb.OleDbType.VarChar)
-                    pTyp.Value = c_left(Typ, 50)
-                    Dim pWert = cmd.Parameters.Add("@Wert", OleDb.OleDbType.VarChar)
-                    pWert.Value = c_left(Wert, 250)
+                    cmd.Parameters.Add("@feld", OleDb.OleDbType.VarChar).Value = c_left(Feld, 50)
+                    cmd.Parameters.Add("@typ", OleDb.OleDbType.VarChar).Value = c_left(Typ, 50)
+                    cmd.Parameters.Add("@Wert", OleDb.OleDbType.VarChar).Value = c_left(Wert, 250)
 
                     Try
                         conn.Open()
@@ -214,14 +211,14 @@ Public Class Tab_Stdrdwerte
                         ' The connection is closed here so the error dialog does not keep it open.
                         ' ret stays False.
                         If conn.State <> ConnectionState.Closed Then conn.Close()
-                        modsonst.msgError(exSQL)
+                        modSonst.msgError(exSQL)
                     End Try
                 End Using
             End Using
 
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return ret
     End Function
@@ -235,7 +232,7 @@ Public Class Tab_Stdrdwerte
 
                 Dim sSql As String = "INSERT INTO " & TableName & " (`feld`, `typ`, `Wert`) VALUES (@feld, @typ, @Wert)"
 
-                Using cmd As New mysql.data.mysqlclient.mysqlcommand(sSql, conn)
+                Using cmd As New MySql.Data.MySqlClient.MySqlCommand(sSql, conn)
                     cmd.Parameters.AddWithValue("@feld", c_left(Feld, 50))
                     cmd.Parameters.AddWithValue("@typ", c_left(Typ, 50))
                     cmd.Parameters.AddWithValue("@Wert", c_left(Wert, 250))
@@ -248,14 +245,14 @@ Public Class Tab_Stdrdwerte
                         ret = True
                     Catch exSQL As Exception
                         If conn.State <> ConnectionState.Closed Then conn.Close()
-                        modsonst.msgError(exSQL)
+                        modSonst.msgError(exSQL)
                     End Try
                 End Using
             End Using
 
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return ret
     End Function
@@ -273,7 +270,7 @@ Public Class Tab_Stdrdwerte
             End If
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return ret
     End Function
@@ -291,13 +288,10 @@ Public Class Tab_Stdrdwerte
                     ' OleDb binds ? placeholders by position and ignores the parameter names, so
                     ' the order of Add calls must follow the SQL: typ, Wert, then feld for the
                     ' WHERE clause.
-                    Dim pTyp = cmd.Parameters.Add("@typ", OleDb.OleDbType.VarChar)
-                    pTyp.Value = c_left(Typ, 50)
-                    Dim pWert = cmd.Parameters.Add("@Wert", OleDb.OleDbType.VarChar)
-                    pWert.Value = c_left(Wert, 250)
+                    cmd.Parameters.Add("@typ", OleDb.OleDbType.VarChar).Value = c_left(Typ, 50)
+                    cmd.Parameters.Add("@Wert", OleDb.OleDbType.VarChar).Value = c_left(Wert, 250)
 
-                    Dim pFeld = cmd.Parameters.Add("@feld", OleDb.OleDbType.VarChar)
-                    pFeld.Value = c_left(Feld, 50)
+                    cmd.Parameters.Add("@feld", OleDb.OleDbType.VarChar).Value = c_left(Feld, 50)
 
                     Try
                         conn.Open()
@@ -309,14 +303,14 @@ Public Class Tab_Stdrdwerte
                         ret = True
                     Catch exSQL As Exception
                         If conn.State <> ConnectionState.Closed Then conn.Close()
-                        modsonst.msgError(exSQL)
+                        modSonst.msgError(exSQL)
                     End Try
                 End Using
             End Using
 
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return ret
     End Function
@@ -331,7 +325,7 @@ Public Class Tab_Stdrdwerte
                 Dim sSql As String = "UPDATE " & TableName & " SET  `typ`=@typ, `Wert`=@Wert" &
                                      "  WHERE feld = @feld"
 
-                Using cmd As New mysql.data.mysqlclient.mysqlcommand(sSql, conn)
+                Using cmd As New MySql.Data.MySqlClient.MySqlCommand(sSql, conn)
                     cmd.Parameters.AddWithValue("@typ", c_left(Typ, 50))
                     cmd.Parameters.AddWithValue("@Wert", c_left(Wert, 250))
                     cmd.Parameters.AddWithValue("@feld", c_left(Feld, 50))
@@ -346,14 +340,14 @@ Public Class Tab_Stdrdwerte
                         ret = True
                     Catch exSQL As Exception
                         If conn.State <> ConnectionState.Closed Then conn.Close()
-                        modsonst.msgError(exSQL)
+                        modSonst.msgError(exSQL)
                     End Try
                 End Using
             End Using
 
 
         Catch ex As Exception
-            modsonst.msgError(ex)
+            modSonst.msgError(ex)
         End Try
         Return ret
     End Function
