@@ -63,11 +63,6 @@ Module modSonst
                 End Try
 
             End If
-
-            Try
-            Catch ex1 As Exception
-
-            End Try
         Catch ex1 As Exception
 
         End Try
