@@ -317,9 +317,9 @@ Public Class Tab_Tapi_Anrufe
                             conn.Close()
                             ret = True
                         Catch ex As Exception
-                            ' A State of 0 is ConnectionState.Closed. The connection is closed
-                            ' before the error is reported, and only if it is open.
-                            If conn.State <> 0 Then conn.Close()
+                            ' The connection is closed before the error is reported, and only if
+                            ' it is open.
+                            If conn.State <> ConnectionState.Closed Then conn.Close()
                             msgError(ex)
                         End Try
                     End Using
@@ -377,7 +377,7 @@ Public Class Tab_Tapi_Anrufe
                             conn.Close()
                             ret = True
                         Catch ex As Exception
-                            If conn.State <> 0 Then conn.Close()
+                            If conn.State <> ConnectionState.Closed Then conn.Close()
                             msgError(ex)
                         End Try
                     End Using
@@ -464,7 +464,7 @@ Public Class Tab_Tapi_Anrufe
                             conn.Close()
                             ret = True
                         Catch ex As Exception
-                            If conn.State <> 0 Then conn.Close()
+                            If conn.State <> ConnectionState.Closed Then conn.Close()
                             msgError(ex)
                         End Try
                     End Using
@@ -526,7 +526,7 @@ Public Class Tab_Tapi_Anrufe
                             conn.Close()
                             ret = True
                         Catch ex As Exception
-                            If conn.State <> 0 Then conn.Close()
+                            If conn.State <> ConnectionState.Closed Then conn.Close()
                             msgError(ex)
                         End Try
                     End Using
