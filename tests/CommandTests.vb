@@ -19,7 +19,6 @@ Public Class CommandTests
             Assert.Contains("drop", oOut.ToString())
         Finally
             CloseBar(f)
-            Console.SetOut(New StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
         End Try
     End Sub
 

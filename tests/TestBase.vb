@@ -41,9 +41,13 @@ Module TestBase
         Return f
     End Function
 
+    ''' <summary>
+    ''' Closes the bar and gives the console back to standard output, in case a test captured it.
+    ''' </summary>
     Sub CloseBar(ByVal f As frmStart)
         cTapi.CloseLineByName(cEinst.TAPI_Line)
         f.Close()
+        Console.SetOut(New StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
     End Sub
 
     ''' <summary>

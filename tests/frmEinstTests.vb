@@ -36,7 +36,6 @@ Public Class frmEinstTests
             Assert.Equal("", CommandRow(sBase, "cmd2Tapi.txt"))
         Finally
             CloseBar(f)
-            Console.SetOut(New StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
         End Try
     End Sub
 
